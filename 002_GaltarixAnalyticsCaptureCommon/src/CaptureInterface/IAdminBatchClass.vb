@@ -1,0 +1,17 @@
+Namespace CaptureInterface
+
+    ''' <summary>
+    ''' Admin view of a batch class: its fields, document and folder classes, queues, and assigned
+    ''' groups and users.
+    ''' </summary>
+    Public Interface IAdminBatchClass
+        ReadOnly Property Name As String
+        ReadOnly Property BatchFields As List(Of IAdminField)
+        ReadOnly Property DocumentClasses As List(Of IAdminDocumentClass)
+        ReadOnly Property FolderClasses As List(Of IAdminFolderClass)
+        ReadOnly Property Queues As List(Of String)
+        ReadOnly Property AssignedGroups As List(Of String)
+        ReadOnly Property AssignedUsers As List(Of String)
+        Function IsInvokeWFAOnBatchDelete(uniqueId As String) As Boolean
+    End Interface
+End Namespace

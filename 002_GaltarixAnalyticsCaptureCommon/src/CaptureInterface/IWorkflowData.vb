@@ -1,0 +1,17 @@
+Namespace CaptureInterface
+
+    ''' <summary>
+    ''' Runtime view of one workflow step: the current and next module, next site and state, and the
+    ''' batch with its class.
+    ''' </summary>
+    Public Interface IWorkflowData
+        ReadOnly Property NextCaptureModule As ICaptureModule
+        ReadOnly Property NextCaptureSite As ICaptureSite
+        ReadOnly Property Batch As IBatch
+        ReadOnly Property BatchClass As IWorkflowAgentBatchClass
+        ReadOnly Property CurrentCaptureModule As ICaptureModule
+        ReadOnly Property NextStateName As String
+        ReadOnly Property ErrorText As String
+        Function FeatureSupported(n As Integer) As Boolean
+    End Interface
+End Namespace

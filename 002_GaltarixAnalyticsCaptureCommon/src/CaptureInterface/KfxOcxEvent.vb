@@ -1,0 +1,16 @@
+Namespace CaptureInterface
+
+''' <summary>
+''' Values are explicit and out of order, and ActionEvent casts raw integers to them.
+''' </summary>
+Public Enum KfxOcxEvent
+
+        KfxOcxEventContextChanged = 7
+
+        KfxOcxEventPublishErrorsGet = 1001
+
+        KfxOcxEventMenuClicked = 15
+
+    End Enum
+
+End Namespace
