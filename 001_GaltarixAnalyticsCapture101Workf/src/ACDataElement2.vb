@@ -27,7 +27,7 @@ Public Class ACDataElement2
         Return Nothing
     End Function
 
-    Public Property AttributeValue(ByVal name As String) As String Implements CaptureInterface.Wrapper.IACDataElement2.AttributeValue
+    Public Property AttributeValue(ByVal name As String) As String Implements CaptureInterface.Wrapper.IACDataElement2.Item
         Get
             Return _acDataElement.AttributeValue(name)
         End Get

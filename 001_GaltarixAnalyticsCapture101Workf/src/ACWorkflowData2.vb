@@ -42,7 +42,7 @@ Public Class ACWorkflowData2
     ''' <summary>
     ''' Reads and writes go straight to the batch's custom storage. Nothing is cached here.
     ''' </summary>
-    Public Property BatchCustomStorageString(name As String) As String Implements CaptureInterface.Wrapper.IACWorkflowData2.BatchCustomStorageString
+    Public Property BatchCustomStorageString(name As String) As String Implements CaptureInterface.Wrapper.IACWorkflowData2.Item
         Get
             Return _acWorkflowData.BatchCustomStorageString(name)
         End Get

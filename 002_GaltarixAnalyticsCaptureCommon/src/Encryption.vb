@@ -5,8 +5,10 @@ Imports System.Text
 Friend Class Encryption
     Private Const Pswd As String = "PLACEHOLDER_PASSPHRASE"
 
-    Private ReadOnly _encryptor As ICryptoTransform = Nothing
-    Private ReadOnly _decryptor As ICryptoTransform = Nothing
+    ' The key and IV, not transforms: a transform is made for each call, because not every
+    ' runtime resets one after its final block.
+    Private ReadOnly _keyBytes As Byte()
+    Private ReadOnly _iv As Byte()
     Private ReadOnly _saltValueBytes As Byte()
 
     Public Sub New(salt As String)
@@ -17,10 +19,8 @@ Friend Class Encryption
         End If
         Dim derivedPassword As New Rfc2898DeriveBytes(Encoding.Unicode.GetBytes(Pswd), _saltValueBytes, 1)
         Dim sed As New TripleDESCryptoServiceProvider()
-        Dim IV As Byte() = New Byte(sed.IV.Length - 1) {}
-        Dim keyBytes As Byte() = derivedPassword.GetBytes(CInt(sed.KeySize / 8))
-        _encryptor = sed.CreateEncryptor(keyBytes, IV)
-        _decryptor = sed.CreateDecryptor(keyBytes, IV)
+        _iv = New Byte(sed.IV.Length - 1) {}
+        _keyBytes = derivedPassword.GetBytes(CInt(sed.KeySize / 8))
     End Sub
 
     Public ReadOnly Property Salt() As String
@@ -33,7 +33,7 @@ Friend Class Encryption
         Dim dataBytes As Byte() = AddSalt(Encoding.UTF8.GetBytes(input))
         SyncLock Me
             Using cipherStream As New MemoryStream()
-                Using cryptoStream As New CryptoStream(cipherStream, _encryptor, CryptoStreamMode.Write)
+                Using cryptoStream As New CryptoStream(cipherStream, New TripleDESCryptoServiceProvider().CreateEncryptor(_keyBytes, _iv), CryptoStreamMode.Write)
                     cryptoStream.Write(dataBytes, 0, dataBytes.Length)
                     cryptoStream.FlushFinalBlock()
                     Return Convert.ToBase64String(cipherStream.ToArray())
@@ -51,7 +51,7 @@ Friend Class Encryption
         Dim len As Integer
         SyncLock Me
             Using cipherStream As New MemoryStream(dataBytes)
-                Using cryptoStream As New CryptoStream(cipherStream, _decryptor, CryptoStreamMode.Read)
+                Using cryptoStream As New CryptoStream(cipherStream, New TripleDESCryptoServiceProvider().CreateDecryptor(_keyBytes, _iv), CryptoStreamMode.Read)
                     len = cryptoStream.Read(decryptedBytes, 0, decryptedBytes.Length)
                 End Using
             End Using

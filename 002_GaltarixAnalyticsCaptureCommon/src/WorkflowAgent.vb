@@ -44,6 +44,72 @@ Public Class WorkflowAgent
     ConfigFromFile.Refresh()
   End Sub
 
+  ''' <summary>
+  ''' Builds the session of this workflow step from the batch and hands it to the event sender.
+  ''' </summary>
+  Public Sub ProcessWorkflow(workflowData As IWorkflowData, siteInfo As ISiteInfo)
+    Dim batch As IBatch = workflowData.Batch
+    _moduleName = workflowData.CurrentCaptureModule.Name
+    _batchName = batch.Name
+
+    Dim session As New Session20()
+    session.BatchName = batch.Name
+    session.BatchClassName = batch.BatchClassName
+    session.BatchGuid = batch.BatchGuid
+    session.ExternalBatchId = batch.ExternalBatchId
+    session.BatchReferenceId = batch.BatchReferenceId
+    session.Priority = batch.Priority
+    session.BatchCreationDateTime = GetBatchCreationDateUtc(batch)
+    session.Documents = batch.Documents.ToArray()
+    session.DocumentCount = session.Documents.Length
+    session.Pages = batch.Pages.ToArray()
+    session.PageCount = session.Pages.Length
+    session.BatchFields = batch.Fields.Cast(Of Field121)().ToArray()
+    session.ChangedFieldsOnly = batch.ChangedFieldsOnly
+
+    session.ModuleName = workflowData.CurrentCaptureModule.Name
+    session.ModuleUniqueId = workflowData.CurrentCaptureModule.Id
+    session.NextQueue = workflowData.NextCaptureModule.Id
+    session.NextState = workflowData.NextStateName
+    session.CurrentState = getCurrentState(workflowData.NextStateName, workflowData.CurrentCaptureModule.Id, workflowData.NextCaptureModule.Id)
+    session.ErrorMessage = workflowData.ErrorText
+
+    ' The latest history entry is the step being reported.
+    Dim historyEntry As IBatchHistoryEntry = batch.BatchHistoryEntries.LastOrDefault()
+    If historyEntry IsNot Nothing Then
+      session.StartTime = ParseDateUtc(historyEntry.StartDateTime)
+      session.EndTime = ParseDateUtc(historyEntry.EndDateTime)
+      session.Operator = historyEntry.UserId
+      session.StationId = historyEntry.StationId
+    End If
+
+    session.SiteId = siteInfo.SiteId()
+    session.SiteName = siteInfo.SiteName()
+    session.IsRemoteSite = If(IsRemoteSite, "1", "0")
+    session.MachineName = Environment.MachineName
+    session.KCVersion = AnalyticsEnvironment.KCVersion
+    session.KTMVersion = AnalyticsEnvironment.KTMVersion
+    session.WFAVersion = GetType(WorkflowAgent).Assembly.GetName().Version.ToString()
+
+    ' Written by the admin publish of the batch class.
+    Dim publishGuid As ICustomStorageString = workflowData.BatchClass.CustomStorageStrings.FirstOrDefault(Function(css) css.Name = "Galtarix.Analytics.Capture.BatchClassGUID")
+    If publishGuid IsNot Nothing AndAlso Not String.IsNullOrEmpty(publishGuid.Value) Then
+      session.PublishGuid = New Guid(publishGuid.Value)
+    End If
+
+    Dim sender As New EventSender()
+    sender.Send(workflowData, session, siteInfo)
+  End Sub
+
+  Private Shared Function ParseDateUtc(text As String) As DateTime?
+    Dim result As DateTime
+    If Not DateTime.TryParse(text, result) Then
+      Return Nothing
+    End If
+
+    Return result.ToUniversalTime()
+  End Function
+
   Private Function getCurrentState(nextState As String, currentQueue As String, nextQueue As String) As String
     Dim currentState As String
 

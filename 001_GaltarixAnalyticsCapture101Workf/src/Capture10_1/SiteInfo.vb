@@ -33,5 +33,9 @@ Partial Public Class SiteInfo
     Public Function SiteName() As String Implements CaptureInterface.ISiteInfo.SiteName
         Return _siteName
     End Function
+
+    Public Function SiteGUID() As String Implements CaptureInterface.ISiteInfo.SiteGUID
+        Return _siteGuid
+    End Function
 End Class
 End Namespace

@@ -59,10 +59,10 @@ Namespace CaptureInterface
         End Property
 
         ''' <summary>
-        ''' Available only through AdminBatchClass, not through IAdminBatchClass. Reads and writes
-        ''' go straight to the application with no caching.
+        ''' The default property of IAdminBatchClass. Reads and writes go straight to the
+        ''' application with no caching.
         ''' </summary>
-        Public Property CustomStorageString(ByVal name As String) As String
+        Public Property CustomStorageString(ByVal name As String) As String Implements IAdminBatchClass.CustomStorageString
             Get
                 Return _batchClass.CustomStorageString(name)
             End Get

@@ -40,7 +40,7 @@ Public Class AdminBatchField
 
             Dim tempString As String
             Try
-                tempString = _batchClass.CustomBatchCustomStorage(strCssKey)
+                tempString = _batchClass.CustomStorageString(strCssKey)
             Catch ex As Exception
                 tempString = ""
             End Try
@@ -48,7 +48,7 @@ Public Class AdminBatchField
         End Get
         Set(value As String)
             Dim strCssKey As String = GetCssKey(Me.Name, name)
-            _batchClass.CustomBatchCustomStorage(strCssKey) = value
+            _batchClass.CustomStorageString(strCssKey) = value
         End Set
     End Property
 

@@ -13,5 +13,9 @@ Namespace CaptureInterface
         ReadOnly Property AssignedGroups As List(Of String)
         ReadOnly Property AssignedUsers As List(Of String)
         Function IsInvokeWFAOnBatchDelete(uniqueId As String) As Boolean
+        ''' <summary>
+        ''' Default property, so batchClass("name") reads or writes a batch class custom storage string.
+        ''' </summary>
+        Default Property CustomStorageString(name As String) As String
     End Interface
 End Namespace

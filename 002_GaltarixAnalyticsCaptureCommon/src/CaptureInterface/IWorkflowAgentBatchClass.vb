@@ -8,5 +8,9 @@ Namespace CaptureInterface
         ''' A read-only property with a parameter, so it is read as GetFolderClass(name).
         ''' </summary>
         ReadOnly Property GetFolderClass(folderClassName As String) As IWorkflowAgentFolderClass
+        ''' <summary>
+        ''' Default property, so batchClass(formTypeName) gives the form type.
+        ''' </summary>
+        Default ReadOnly Property GetFormType(formTypeName As String) As IFormtype
     End Interface
 End Namespace

@@ -13,5 +13,9 @@ Namespace CaptureInterface
         ReadOnly Property NextStateName As String
         ReadOnly Property ErrorText As String
         Function FeatureSupported(n As Integer) As Boolean
+        ''' <summary>
+        ''' Default property, so data("name") reads or writes a batch custom storage string.
+        ''' </summary>
+        Default Property BatchCustomStorageString(name As String) As String
     End Interface
 End Namespace

@@ -11,6 +11,10 @@ Public Enum KfxOcxEvent
 
         KfxOcxEventMenuClicked = 15
 
+        KfxOcxEventBatchClassRename = 20
+
+        KfxOcxEventSave = 8
+
     End Enum
 
 End Namespace

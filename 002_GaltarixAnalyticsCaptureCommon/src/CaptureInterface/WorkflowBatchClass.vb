@@ -74,7 +74,8 @@ Public Class WorkflowBatchClass
     ''' An unknown name returns the shared NoneFormtype instead of throwing. A Nothing name still
     ''' throws, because Dictionary rejects null keys.
     ''' </summary>
-    Public ReadOnly Property GetFormType(ByVal formTypeName As String) As IFormtype
+    Public ReadOnly Property GetFormType(ByVal formTypeName As String) As IFormtype _
+        Implements IWorkflowAgentBatchClass.GetFormType
         Get
             If _formTypes.ContainsKey(formTypeName) Then
                 Return _formTypes(formTypeName)

@@ -80,7 +80,7 @@ Public Class WorkflowData
     ''' Batch-level custom storage strings are read and written through the workflow data item, not
     ''' through the setup elements.
     ''' </summary>
-    Public Property BatchCustomStorageString(ByVal name As String) As String
+    Public Property BatchCustomStorageString(ByVal name As String) As String Implements IWorkflowData.BatchCustomStorageString
         Get
             Return _workflowData.Item(name)
         End Get

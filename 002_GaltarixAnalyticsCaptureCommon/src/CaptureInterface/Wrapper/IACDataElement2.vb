@@ -5,7 +5,7 @@ Namespace CaptureInterface.Wrapper
         ''' <summary>
         ''' Default property, so element("name") reads or writes an attribute by name.
         ''' </summary>
-        Default Property AttributeValue(attributeName As String) As String
+        Default Property Item(attributeName As String) As String
         Function FindChildElementsByName(elementName As String) As IACDataElementCollection2
         ''' <summary>
         ''' Returns one matching child, while FindChildElementsByName returns every child with that

@@ -10,7 +10,7 @@ Namespace CaptureInterface.Wrapper
         ''' <summary>
         ''' Default property, so data("name") reads or writes a batch custom storage string.
         ''' </summary>
-        Default Property BatchCustomStorageString(name As String) As String
+        Default Property Item(name As String) As String
         ReadOnly Property NextSite As ISite2
         ReadOnly Property NextModule As IModule2
         ReadOnly Property CurrentModule As IModule2
