@@ -3,6 +3,7 @@ Imports Galtarix.Analytics.Capture.Common
 Imports Galtarix.Analytics.Capture.Common.Ixbedor.EventListener
 Imports Galtarix.Capture.SDK.Data
 Imports Galtarix.Capture.SDK.Workflow
+Imports Galtarix.Analytics.Capture10_1.WorkflowAgent
 Imports Microsoft.Win32
 
 <Assembly: CollectionBehavior(DisableTestParallelization:=True)>
@@ -59,6 +60,21 @@ Public Module TestHost
         data.NextSite = New ACWorkflowItem("Head Office")
         data.NextState = New ACWorkflowItem(nextState)
         Return data
+    End Function
+
+    ''' <summary>
+    ''' Calls the workflow agent the way the capture host does.
+    ''' </summary>
+    Public Sub RunStep(data As IACWorkflowData)
+        Dim agent As IACWorkflowAgent = New EventSenderWorkflowAgent()
+        agent.ProcessWorkflow(data)
+    End Sub
+
+    Public Function FreePort() As Integer
+        Dim probe As New Net.Sockets.TcpListener(Net.IPAddress.Loopback, 0)
+        probe.Start()
+        FreePort = DirectCast(probe.LocalEndpoint, Net.IPEndPoint).Port
+        probe.Stop()
     End Function
 
     Public Function LoadSample() As XmlDocument

@@ -1,6 +1,4 @@
 Imports Galtarix.Analytics.Capture.Common.Ixbedor.EventListener
-Imports Galtarix.Analytics.Capture10_1.WorkflowAgent
-Imports Galtarix.Capture.SDK.Workflow
 
 ''' <summary>
 ''' Steps through the workflow agent with the listener unreachable, so each session stays in the
@@ -8,11 +6,6 @@ Imports Galtarix.Capture.SDK.Workflow
 ''' </summary>
 Public Class WorkflowStepTests
     Private Const Unreachable As String = "http://127.0.0.1:9/"
-
-    Private Shared Sub RunStep(data As IACWorkflowData)
-        Dim agent As IACWorkflowAgent = New EventSenderWorkflowAgent()
-        agent.ProcessWorkflow(data)
-    End Sub
 
     <Fact>
     Public Sub Step_BuildsSessionWithFolders_KeepsItAndLogsWhenListenerIsDown()
