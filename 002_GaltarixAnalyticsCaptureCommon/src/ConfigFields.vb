@@ -49,6 +49,9 @@ Public Class ConfigFields
         End If
 
         FieldDataGridView.Rows.Clear()
+        ' Adding a row sets its cells, which some runtimes report as value changes: the rows are
+        ' filled with the change handler off, so only the user's edits count.
+        RemoveHandler FieldDataGridView.CellValueChanged, AddressOf FieldDataGridView_CellValueChanged
         For Each field As IAdminField In _adminFields
             Dim fieldName As String = field.Name
             Dim fieldValue As Boolean
@@ -65,6 +68,7 @@ Public Class ConfigFields
             Dim row = New Object() {fieldValue, fieldName}
             FieldDataGridView.Rows.Add(row)
         Next
+        AddHandler FieldDataGridView.CellValueChanged, AddressOf FieldDataGridView_CellValueChanged
         ' Clear the default first-row selection so Select and Clear act only on rows the user
         ' picks.
         FieldDataGridView.ClearSelection()

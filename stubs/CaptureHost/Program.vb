@@ -11,21 +11,28 @@ Module Program
         {"--data", Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "SampleData.xml")}, {"--server", "server"},
         {"--station", "ST1"}, {"--site-id", "1"}, {"--site-name", "Head Office"}, {"--remote-site", "0"},
         {"--batch", "Batch 1"}, {"--module", "scan.exe"}, {"--module-name", "Scan"}, {"--next", "release.exe"},
-        {"--next-name", "Export"}, {"--state", "Ready"}, {"--error", ""}, {"--features", ""}}
+        {"--next-name", "Export"}, {"--state", "Ready"}, {"--error", ""}, {"--features", ""},
+        {"--batch-class", "Invoices"}, {"--menu", ""}, {"--publish", ""}, {"--rename", ""}}
 
+    <STAThread>
     Function Main(args As String()) As Integer
-        For i = 1 To args.Length - 2 Step 2
+        Dim i = 1
+        While i < args.Length
             If Not Options.ContainsKey(args(i)) Then Throw New ArgumentException("Unknown option " & args(i))
-            Options(args(i)) = args(i + 1)
-        Next
+            ' --publish takes no value and --rename takes two: the old and the new name.
+            Dim count = If(args(i) = "--publish", 0, If(args(i) = "--rename", 2, 1))
+            Options(args(i)) = If(count = 0, "yes", String.Join(vbTab, args.Skip(i + 1).Take(count)))
+            i += count + 1
+        End While
         WriteHostSettings()
         Dim data As New XmlDocument()
         data.Load(Options("--data"))
         Try
             Select Case If(args.Length > 0, args(0), "")
                 Case "workflow" : Return Workflow(data)
+                Case "admin" : Return Admin(data)
                 Case Else
-                    Console.WriteLine("Usage: CaptureHost.exe workflow [--option value]...")
+                    Console.WriteLine("Usage: CaptureHost.exe workflow|admin [--option value]...")
                     Console.WriteLine("Options and defaults: " & String.Join(" ", Options.Select(Function(o) o.Key & " """ & o.Value & """")))
                     Return 2
             End Select
@@ -87,5 +94,36 @@ Module Program
             Console.WriteLine("Failed: " & ex.Message)
             Return 1
         End Try
+    End Function
+
+    ''' <summary>
+    ''' One administration action on a batch class, through the agent's setup class.
+    ''' </summary>
+    Private Function Admin(data As XmlDocument) As Integer
+        Dim app As New AdminApplication(data.SelectSingleNode("/CaptureData/Setup"), Options("--batch-class"))
+        Dim setup = CreateObject("GaltarixAnalytics.CaptureWFASetup")
+        setup.Initialize(app)
+        If Options("--menu") <> "" Then
+            If Not app.Menus.Contains(Options("--menu")) Then
+                Console.WriteLine("No menu entry '{0}'. Entries: {1}", Options("--menu"), String.Join(", ", app.Menus))
+                Return 2
+            End If
+            setup.ActionEvent(KfxOcxEvent.KfxOcxEventMenuClicked, Options("--menu"), 0)
+        ElseIf Options("--publish") <> "" Then
+            Dim messages As Object = New String() {}
+            setup.ActionEvent(KfxOcxEvent.KfxOcxEventContextChanged, Nothing, 0)
+            setup.ActionEvent(KfxOcxEvent.KfxOcxEventPublishErrorsGet, messages, 0)
+            setup.ActionEvent(KfxOcxEvent.KfxOcxEventPublishErrorsGet, messages, 0)
+            Console.WriteLine("Publish messages: " & If(messages.Length = 0, "none", String.Join(" | ", DirectCast(messages, String()))))
+        ElseIf Options("--rename") <> "" Then
+            Dim names = Options("--rename").Split(vbTab)
+            Dim field = DirectCast(data.SelectSingleNode(String.Format("/CaptureData/Setup/BatchClasses/BatchClass[@Name='{0}']/BatchFieldDefinitions/BatchFieldDefinition[@Name='{1}']", Options("--batch-class"), names(0))), XmlElement)
+            If field Is Nothing Then Throw New ArgumentException("No batch field " & names(0))
+            field.SetAttribute("Name", names(1))
+            setup.ActionEvent(KfxOcxEvent.KfxOcxEventBatchClassRename, New With {.OldName = names(0), .NewName = names(1)}, 0)
+            setup.ActionEvent(KfxOcxEvent.KfxOcxEventSave, Nothing, 0)
+            Console.WriteLine("Renamed batch field '{0}' to '{1}'.", names(0), names(1))
+        End If
+        Return 0
     End Function
 End Module

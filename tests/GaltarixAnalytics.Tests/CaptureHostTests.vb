@@ -6,22 +6,7 @@ Imports EventListener
 ''' Batch steps run by the capture host stand-in, as a user runs it, over a copy of the sample data.
 ''' </summary>
 Public Class CaptureHostTests
-    Private ReadOnly _data As String = Path.Combine(ServerPath, Guid.NewGuid().ToString() & ".xml")
-
-    Public Sub New()
-        File.Copy(SampleData, _data)
-    End Sub
-
-    Private Function RunHost(ParamArray args As String()) As String
-        Dim start As New ProcessStartInfo("mono", String.Join(" ", {Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CaptureHost.exe"), "workflow",
-            "--data", _data, "--server", ServerPath, "--station", "TEST-STATION", "--site-id", "7"}.Concat(args).Select(Function(a) """" & a & """")))
-        start.UseShellExecute = False
-        start.RedirectStandardOutput = True
-        Using host = Process.Start(start)
-            RunHost = host.StandardOutput.ReadToEnd()
-            host.WaitForExit()
-        End Using
-    End Function
+    Private ReadOnly _data As String = CopySample()
 
     <Fact>
     Public Sub Workflow_SendsTheBatchToTheListener()
@@ -29,7 +14,7 @@ Public Class CaptureHostTests
         Dim received = Path.Combine(ServerPath, "received-" & port)
         Using listener = EventListener.Listener.Start(port, "analyst", "s3cret", {}, received)
             WriteConfig("http://127.0.0.1:" & port & "/")
-            Assert.Contains("Done: batch 'Batch 2' from scan.exe to index.exe (Ready).", RunHost("--batch", "Batch 2", "--next", "index.exe"))
+            Assert.Contains("Done: batch 'Batch 2' from scan.exe to index.exe (Ready).", RunHost(_data, "workflow", "--batch", "Batch 2", "--next", "index.exe"))
         End Using
 
         Using stream = File.OpenRead(Directory.GetFiles(received).Single())
@@ -50,7 +35,7 @@ Public Class CaptureHostTests
             Replace("<AlwaysSendBatchToQCOnError>false<", "<AlwaysSendBatchToQCOnError>true<").
             Replace("<MaxRetriesWebService>10<", "<MaxRetriesWebService>0<").
             Replace("<RetrySecondsWebService>10<", "<RetrySecondsWebService>0<"))
-        Assert.Contains("Sent to Quality Control: Error sending data:", RunHost("--batch", "Batch 1", "--next", "release.exe"))
+        Assert.Contains("Sent to Quality Control: Error sending data:", RunHost(_data, "workflow", "--batch", "Batch 1", "--next", "release.exe"))
         Assert.Contains("NextModuleID=""qc.exe""", File.ReadAllText(_data))
     End Sub
 
@@ -60,13 +45,53 @@ Public Class CaptureHostTests
         Dim received = Path.Combine(ServerPath, "received-" & port)
         Using listener = EventListener.Listener.Start(port, "analyst", "s3cret", {}, received)
             WriteConfig("http://127.0.0.1:" & port & "/", Function(xml) xml.Replace("<DisableWFA>false<", "<DisableWFA>true<"))
-            Assert.Contains("Done:", RunHost("--next", "index.exe"))
+            Assert.Contains("Done:", RunHost(_data, "workflow", "--next", "index.exe"))
             Assert.DoesNotContain("PendingData", File.ReadAllText(_data))
 
             WriteConfig("http://127.0.0.1:" & port & "/", Function(xml) xml.Replace("<DisableSendingFromRemoteSite>false<", "<DisableSendingFromRemoteSite>true<"))
-            Assert.Contains("Done:", RunHost("--next", "index.exe", "--remote-site", "1"))
+            Assert.Contains("Done:", RunHost(_data, "workflow", "--next", "index.exe", "--remote-site", "1"))
             Assert.Contains("Galtarix.Analytics.Capture.PendingData1", File.ReadAllText(_data))
         End Using
         Assert.Empty(Directory.GetFiles(received))
+    End Sub
+End Class
+
+''' <summary>
+''' The administration side through the host stand-in's admin verb and the agent's setup class.
+''' </summary>
+Public Class AdminHostTests
+    Private ReadOnly _data As String = CopySample()
+
+    <Fact>
+    Public Sub Publish_SendsTheBatchClassAndStoresItsGuid_OrAsksForTheUrl()
+        Dim port = FreePort()
+        Dim received = Path.Combine(ServerPath, "received-" & port)
+        Using listener = EventListener.Listener.Start(port, "analyst", "s3cret", {}, received)
+            WriteConfig("http://127.0.0.1:" & port & "/")
+            Assert.Contains("Publish messages: none", RunHost(_data, "admin", "--publish"))
+        End Using
+        Dim publish = DirectCast(New DataContractSerializer(GetType(Publish)).ReadObject(File.OpenRead(Directory.GetFiles(received).Single())), Publish2100)
+        Assert.Equal("Invoices", publish.BatchClass)
+        Assert.Equal({"Invoice", "Letter"}, publish.Classes.Select(Function(c) c.Class))
+        Assert.Equal({"InvoiceNumber", "Total", "AccountNumber", "Comment", "Item", "Amount"}, publish.Classes(0).Fields)
+        Assert.Equal({"scan.exe", "index.exe", "release.exe"}, publish.Queues)
+        Assert.Equal({"Customer"}, publish.FolderClassName)
+        Assert.Equal({"Text", "Currency", "Date"}, publish.FieldTypeName)
+        Assert.Equal({"jdoe"}, publish.AssignedUsers)
+        Assert.Contains(String.Format("Name=""Galtarix.Analytics.Capture.BatchClassGUID"" Value=""{0}""", publish.Guid.ToString().ToUpper()), File.ReadAllText(_data))
+
+        WriteConfig("")
+        Assert.Contains("Publish messages: Analytics URL must be set.", RunHost(_data, "admin", "--publish"))
+    End Sub
+
+    <Fact>
+    Public Sub RenameThenSave_MovesTheFieldSelection()
+        File.WriteAllText(_data, File.ReadAllText(_data).Replace("<BatchClassCustomStorageStrings />",
+            "<BatchClassCustomStorageStrings><BatchClassCustomStorageString Name=""Region Galtarix.Analytic.Selected"" Value=""False"" /></BatchClassCustomStorageStrings>"))
+        Assert.Contains("Renamed batch field 'Region' to 'Area'.", RunHost(_data, "admin", "--rename", "Region", "Area"))
+        Dim data = File.ReadAllText(_data)
+        Assert.Contains("<BatchFieldDefinition Name=""Area""", data)
+        Assert.Contains("Name=""Area Galtarix.Analytic.Selected"" Value=""False""", data)
+        Assert.Contains("Name=""Region Galtarix.Analytic.Selected"" Value=""""", data)
     End Sub
 End Class

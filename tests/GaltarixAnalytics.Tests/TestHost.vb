@@ -31,16 +31,17 @@ Public Module TestHost
     ''' Settings pointing at url, with a file edit applied to the XML as a user would make it.
     ''' </summary>
     Public Sub WriteConfig(url As String, Optional edit As Func(Of String, String) = Nothing)
-        File.Delete(Path.Combine(ServerPath, "Config", "KA4CConfig.xml"))
+        Dim settingsFile = Path.Combine(ServerPath, "Config", "KA4CConfig.xml")
+        File.Delete(settingsFile)
         Dim config = GaltarixAnalyticsForCaptureConfig.Read()
         config.Url = url
         config.Username = "analyst"
         config.Password = "s3cret"
         config.Write()
-        If edit IsNot Nothing Then
-            Dim file = Path.Combine(ServerPath, "Config", "KA4CConfig.xml")
-            IO.File.WriteAllText(file, edit(IO.File.ReadAllText(file)))
-        End If
+        ' Mono's HTTP client, reusing a kept-alive connection to a listener in this process, now
+        ' and then waits out the whole timeout: the tests connect afresh each call.
+        Dim xml = File.ReadAllText(settingsFile).Replace("<KeepAliveEnabled>true<", "<KeepAliveEnabled>false<")
+        File.WriteAllText(settingsFile, If(edit Is Nothing, xml, edit(xml)))
     End Sub
 
     ''' <summary>
@@ -75,6 +76,25 @@ Public Module TestHost
         probe.Start()
         FreePort = DirectCast(probe.LocalEndpoint, Net.IPEndPoint).Port
         probe.Stop()
+    End Function
+
+    Public Function CopySample() As String
+        CopySample = Path.Combine(ServerPath, Guid.NewGuid().ToString() & ".xml")
+        File.Copy(SampleData, CopySample)
+    End Function
+
+    ''' <summary>
+    ''' Runs the capture host stand-in over a data file, as a user runs it, and returns what it printed.
+    ''' </summary>
+    Public Function RunHost(data As String, ParamArray args As String()) As String
+        Dim start As New ProcessStartInfo("mono", String.Join(" ", {Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "CaptureHost.exe"), args(0),
+            "--data", data, "--server", ServerPath, "--station", "TEST-STATION", "--site-id", "7"}.Concat(args.Skip(1)).Select(Function(a) """" & a & """")))
+        start.UseShellExecute = False
+        start.RedirectStandardOutput = True
+        Using host = Process.Start(start)
+            RunHost = host.StandardOutput.ReadToEnd()
+            host.WaitForExit()
+        End Using
     End Function
 
     Public Function LoadSample() As XmlDocument
