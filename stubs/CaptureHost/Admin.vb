@@ -58,11 +58,11 @@ Public Class AdminItem
     ''' </summary>
     Public Property CustomStorageString(name As String) As String
         Get
-            Dim css = DirectCast(_element.SelectSingleNode(String.Format("{0}CustomStorageStrings/{0}CustomStorageString[@Name='{1}']", _owner, name)), XmlElement)
+            Dim css = FindCustomStorageString(name)
             Return If(css Is Nothing, "", css.GetAttribute("Value"))
         End Get
         Set(value As String)
-            Dim css = DirectCast(_element.SelectSingleNode(String.Format("{0}CustomStorageStrings/{0}CustomStorageString[@Name='{1}']", _owner, name)), XmlElement)
+            Dim css = FindCustomStorageString(name)
             If css Is Nothing Then
                 css = _element(_owner & "CustomStorageStrings").AppendChild(_element.OwnerDocument.CreateElement(_owner & "CustomStorageString"))
                 css.SetAttribute("Name", name)
@@ -70,6 +70,10 @@ Public Class AdminItem
             css.SetAttribute("Value", value)
         End Set
     End Property
+
+    Private Function FindCustomStorageString(name As String) As XmlElement
+        Return DirectCast(_element.SelectSingleNode(String.Format("{0}CustomStorageStrings/{0}CustomStorageString[@Name='{1}']", _owner, name)), XmlElement)
+    End Function
 
     Public Function IsInvokeWFAOnBatchDelete(uniqueId As String) As Boolean
         Return _element.GetAttribute("InvokeWFAOnBatchDelete") = "1"

@@ -70,7 +70,10 @@ Public Class AdminHostTests
             WriteConfig("http://127.0.0.1:" & port & "/")
             Assert.Contains("Publish messages: none", RunHost(_data, "admin", "--publish"))
         End Using
-        Dim publish = DirectCast(New DataContractSerializer(GetType(Publish)).ReadObject(File.OpenRead(Directory.GetFiles(received).Single())), Publish2100)
+        Dim publish As Publish2100
+        Using stream = File.OpenRead(Directory.GetFiles(received).Single())
+            publish = DirectCast(New DataContractSerializer(GetType(Publish)).ReadObject(stream), Publish2100)
+        End Using
         Assert.Equal("Invoices", publish.BatchClass)
         Assert.Equal({"Invoice", "Letter"}, publish.Classes.Select(Function(c) c.Class))
         Assert.Equal({"InvoiceNumber", "Total", "AccountNumber", "Comment", "Item", "Amount"}, publish.Classes(0).Fields)
