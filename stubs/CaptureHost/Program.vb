@@ -120,6 +120,9 @@ Module Program
             Dim field = DirectCast(data.SelectSingleNode(String.Format("/CaptureData/Setup/BatchClasses/BatchClass[@Name='{0}']/BatchFieldDefinitions/BatchFieldDefinition[@Name='{1}']", Options("--batch-class"), names(0))), XmlElement)
             If field Is Nothing Then Throw New ArgumentException("No batch field " & names(0))
             field.SetAttribute("Name", names(1))
+            For Each batchField As XmlElement In data.SelectNodes(String.Format("/CaptureData/Runtime/Batch[@BatchClassName='{0}']/BatchFields/BatchField[@Name='{1}']", Options("--batch-class"), names(0)))
+                batchField.SetAttribute("Name", names(1))
+            Next
             setup.ActionEvent(KfxOcxEvent.KfxOcxEventBatchClassRename, New With {.OldName = names(0), .NewName = names(1)}, 0)
             setup.ActionEvent(KfxOcxEvent.KfxOcxEventSave, Nothing, 0)
             Console.WriteLine("Renamed batch field '{0}' to '{1}'.", names(0), names(1))

@@ -96,5 +96,18 @@ Public Class AdminHostTests
         Assert.Contains("<BatchFieldDefinition Name=""Area""", data)
         Assert.Contains("Name=""Area Galtarix.Analytic.Selected"" Value=""False""", data)
         Assert.Contains("Name=""Region Galtarix.Analytic.Selected"" Value=""""", data)
+
+        ' The next step reads the batch's fields under their new names: the cleared one stays out.
+        Assert.Contains("Renamed batch field 'ScanDate' to 'Scanned'.", RunHost(_data, "admin", "--rename", "ScanDate", "Scanned"))
+        Dim port = FreePort()
+        Dim received = Path.Combine(ServerPath, "received-" & port)
+        Using listener = EventListener.Listener.Start(port, "analyst", "s3cret", {}, received)
+            WriteConfig("http://127.0.0.1:" & port & "/")
+            Assert.Contains("Done:", RunHost(_data, "workflow", "--batch", "Batch 1", "--next", "index.exe"))
+        End Using
+        Using stream = File.OpenRead(Directory.GetFiles(received).Single())
+            Dim session = DirectCast(New DataContractSerializer(GetType(Session)).ReadObject(stream), Session20)
+            Assert.Equal({"Scanned"}, session.BatchFields.Select(Function(f) f.FieldName))
+        End Using
     End Sub
 End Class
