@@ -108,6 +108,9 @@ Module Program
                 Console.WriteLine("No menu entry '{0}'. Entries: {1}", Options("--menu"), String.Join(", ", app.Menus))
                 Return 2
             End If
+            ' Mono's WCF client, called on a thread that holds the Windows Forms synchronization
+            ' context, now and then waits out its whole timeout: the dialogs keep the default context.
+            Windows.Forms.WindowsFormsSynchronizationContext.AutoInstall = False
             setup.ActionEvent(KfxOcxEvent.KfxOcxEventMenuClicked, Options("--menu"), 0)
         ElseIf Options("--publish") <> "" Then
             Dim messages As Object = New String() {}

@@ -12,12 +12,16 @@ Imports Galtarix.Analytics.Capture10_1.WorkflowAgent
 Public Class AdminDialogTests
 
     ''' <summary>
-    ''' Each step waits for its form to be the newest one open, then acts on it.
+    ''' Each step waits for its form to be the newest one open, then acts on it. As in the host, the
+    ''' dialogs' thread drops the Windows Forms synchronization context: Mono's WCF client, called
+    ''' under it, now and then waits out its whole timeout.
     ''' </summary>
     Private Shared Sub Drive(show As Action, ParamArray steps As (Form As String, Act As Action(Of Form))())
         Dim index = 0
         Using timer As New Timer With {.Interval = 100}
             AddHandler timer.Tick, Sub()
+                                       WindowsFormsSynchronizationContext.AutoInstall = False
+                                       Threading.SynchronizationContext.SetSynchronizationContext(Nothing)
                                        Dim forms = Application.OpenForms
                                        If index < steps.Length AndAlso forms.Count > 0 AndAlso forms(forms.Count - 1).GetType().Name = steps(index).Form Then
                                            index += 1
