@@ -14,7 +14,8 @@ Imports Microsoft.Win32
 ''' </summary>
 Public Module TestHost
     Public ReadOnly ServerPath As String = Path.Combine(Path.GetTempPath(), "galtarix-tests-" & Process.GetCurrentProcess().Id)
-    Public ReadOnly SampleData As String = Path.Combine(Path.GetDirectoryName(GetType(TestHost).Assembly.Location), "SampleData.xml")
+    Private ReadOnly TestFolder As String = Path.GetDirectoryName(GetType(TestHost).Assembly.Location)
+    Public ReadOnly SampleData As String = Path.Combine(TestFolder, "SampleData.xml")
 
     Sub New()
         Directory.CreateDirectory(Path.Combine(ServerPath, "Config"))
@@ -87,7 +88,7 @@ Public Module TestHost
     ''' Runs the capture host stand-in over a data file, as a user runs it, and returns what it printed.
     ''' </summary>
     Public Function RunHost(data As String, ParamArray args As String()) As String
-        Dim start As New ProcessStartInfo("mono", String.Join(" ", {Path.Combine(Path.GetDirectoryName(GetType(TestHost).Assembly.Location), "CaptureHost.exe"), args(0),
+        Dim start As New ProcessStartInfo("mono", String.Join(" ", {Path.Combine(TestFolder, "CaptureHost.exe"), args(0),
             "--data", data, "--server", ServerPath, "--station", "TEST-STATION", "--site-id", "7"}.Concat(args.Skip(1)).Select(Function(a) """" & a & """")))
         start.UseShellExecute = False
         start.RedirectStandardOutput = True
