@@ -48,10 +48,17 @@ Public Class WorkflowStepTests
             Replace("<ExcludedFieldNames i:nil=""true"" />", "<ExcludedFieldNames><ExcludedFieldName>Sender</ExcludedFieldName></ExcludedFieldNames>").
             Replace("<IgnoreFieldValues i:nil=""true"" />", "<IgnoreFieldValues><IgnoreFieldValue>N/A</IgnoreFieldValue></IgnoreFieldValues>").
             Replace("<SecureFieldNames />", "<SecureFieldNames><SecureFieldName>AccountNumber</SecureFieldName></SecureFieldNames>"))
-        Dim data = NewStep(LoadSample(), "Batch 1", "index.exe", "verify.exe", "Ready")
+        ' A batch field the class doesn't define counts as selected; validation stores the validity it corrects as "1".
+        Dim document = LoadSample()
+        DirectCast(document.SelectSingleNode("//Batch[@Name='Batch 1']/BatchFields/BatchField[@Name='Region']"), XmlElement).SetAttribute("Name", "Department")
+        Dim invoiceNumber = DirectCast(document.SelectSingleNode("//Batch[@Name='Batch 1']//IndexField[@Name='InvoiceNumber']"), XmlElement)
+        invoiceNumber.SetAttribute("Valid", "0")
+        Dim data = NewStep(document, "Batch 1", "index.exe", "verify.exe", "Ready")
         RunStep(data)
 
+        Assert.Equal("1", invoiceNumber.GetAttribute("Valid"))
         Dim session = DirectCast(PendingSessions(data).Single(), Session20)
+        Assert.Equal({"Department", "ScanDate"}, session.BatchFields.Select(Function(f) f.FieldName))
         Dim invoice = session.Documents(0)
         Assert.Equal({"InvoiceNumber", "Total", "AccountNumber", "Item", "Amount", "Item", "Amount"}, invoice.Fields.Select(Function(f) f.FieldName))
         Assert.Equal("********", invoice.Fields(2).Value)

@@ -421,14 +421,14 @@ Namespace CaptureInterface
                     If _module = KcModule.Validation Then
                         If (Not valid.HasValue) OrElse (Not valid.Value) Then
                             valid = True
-                            indexFieldElement("Valid") = CStr(valid)
+                            indexFieldElement("Valid") = If(valid.Value, "1", "0")
                         End If
                     ElseIf _module = KcModule.RecognitionServer Then
                         'Make sure "Valid" field is synchronized with report's validity even if the value was never changed on the station.
                         Dim isValid = IsFieldValid(elementType, formtype, indexFieldElement)
                         If Nullable.Equals(valid, isValid) = False Then
                             valid = isValid
-                            indexFieldElement("Valid") = CStr(valid)
+                            indexFieldElement("Valid") = If(valid.Value, "1", "0")
                         End If
                     End If
                 End If
@@ -622,8 +622,8 @@ Namespace CaptureInterface
                 Throw New System.Exception("Element type of " & CInt(elementType) & " is not supported.")
             End If
 
-            Dim fieldDef As IWorkflowAgentField = fieldDefinitions(fieldName)
-            If fieldDef.Name = fieldName Then
+            Dim fieldDef As IWorkflowAgentField = Nothing
+            If fieldDefinitions.TryGetValue(fieldName, fieldDef) AndAlso fieldDef.Name = fieldName Then
                 ' Selected is nullable, and an unset value counts as included.
                 Return If(fieldDef.Selected, True)
             Else
