@@ -16,8 +16,7 @@ Public Class WorkflowAgentBatchClassSetup
   'This is a collection of Batch class's which are in the process of being renamed.  The Item in the collection is the new name of the Batchclass.
   Private batchClassNameMap As New Dictionary(Of String, String)
   ''' <summary>
-  ''' Never cleared, so field type names gathered by earlier publishes of this instance stay in
-  ''' the list and are sent again.
+  ''' Cleared at each publish, so only the active batch class's field type names are sent.
   ''' </summary>
   Private lstFieldTypeNames As New List(Of String)
 
@@ -111,6 +110,7 @@ Public Class WorkflowAgentBatchClassSetup
             Dim sending As EventSender = New EventSender(config, config.DebugLogging)
             Try
               Dim publish As Publish2100 = New Publish2100()
+              lstFieldTypeNames.Clear()
               publish.Guid = Guid.NewGuid()
               publish.BatchClass = _adminApp.ActiveBatchClass.Name
               publish.WFAOnBatchDelete = _adminApp.ActiveBatchClass.IsInvokeWFAOnBatchDelete("Galtarix.Analytics.Capture.WorkflowAgent")
@@ -193,7 +193,7 @@ Public Class WorkflowAgentBatchClassSetup
               ' Any failure while gathering or sending becomes a publish message and a log entry
               ' instead of an exception.
               argument = AdminUtility.AddPublishMessage(argument, "Can't send publish data to Analytics.")
-              Logger.Log("Can't send publish data to Analytics: " & ex3.ToString(), config.MaxRetriesFileContention, config.MaxRetriesWebService, config.MaxLogFileSizeMB)
+              Logger.Log("Can't send publish data to Analytics: " & ex3.ToString(), config.MaxRetriesFileContention, config.RetrySecondsFileSystem, config.MaxLogFileSizeMB)
             End Try
           End If
         End If

@@ -171,8 +171,8 @@ Public Class WorkflowBatchHistoryEntry
     ''' "scan.exe:s&lt;TAB&gt;e&lt;TAB&gt;u&lt;TAB&gt;st".
     ''' </summary>
     Public Overrides Function ToString() As String
-        Return String.Format("{0}:{1}{2}{3}{4}{5}{6}{7}{8}", _
-                             ModuleId, vbTab, StartDateTime, vbTab, EndDateTime, _
+        Return String.Format("{0}:{1}{2}{3}{4}{5}{6}{7}", _
+                             ModuleId, StartDateTime, vbTab, EndDateTime, _
                              vbTab, UserId, vbTab, StationId)
     End Function
 End Class
