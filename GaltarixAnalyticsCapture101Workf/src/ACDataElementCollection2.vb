@@ -14,8 +14,8 @@ Public Class ACDataElementCollection2
 
     Public Sub New(ByVal acDataElementCollection As Galtarix.Capture.SDK.Data.IACDataElementCollection)
         _acDataElementCollection = acDataElementCollection
-        For Each acDataElement1 As IACDataElement In acDataElementCollection
-            Me.Add(New ACDataElement2(acDataElement1))
+        For Each element As IACDataElement In acDataElementCollection
+            Me.Add(New ACDataElement2(element))
         Next
     End Sub
 End Class

@@ -28,12 +28,12 @@ Public Class ConfigureUrl
 
     Private Sub buttonTest_Click(sender As Object, e As EventArgs) Handles buttonTest.Click
         Dim config As GaltarixAnalyticsForCaptureConfig = GetConfigFromControls()
-        Dim sender2 As New EventSender(config, config.DebugLogging)
+        Dim eventSender As New EventSender(config, config.DebugLogging)
         Try
             Cursor.Current = Cursors.WaitCursor
             Try
                 ' Test authentication. Throws an exception on failure.
-                sender2.Check()
+                eventSender.Check()
             Finally
                 Cursor.Current = Cursors.Default
             End Try
@@ -49,15 +49,15 @@ Public Class ConfigureUrl
         Try
             Cursor.Current = Cursors.WaitCursor
             Try
-                Dim fieldsR As System.Collections.Generic.IList(Of String)
+                Dim secureFields As System.Collections.Generic.IList(Of String)
 
                 sender.Check()
-                fieldsR = sender.GetSecureFieldsR()
+                secureFields = sender.GetSecureFieldsR()
                 If config.SecureFieldNames Is Nothing Then
                     config.SecureFieldNames = New SecureFieldNameList(Of String)
                 End If
                 config.SecureFieldNames.Clear()
-                For Each item As String In fieldsR
+                For Each item As String In secureFields
                     config.SecureFieldNames.Add(item)
                 Next
             Catch ex As Exception

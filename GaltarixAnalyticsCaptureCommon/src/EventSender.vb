@@ -63,7 +63,7 @@ Public Class EventSender
 
         If _config.DisableSendingFromRemoteSite AndAlso session.IsRemoteSite = "1" Then
             ''''' \\ more sophisticated check
-            Dim doSend As Boolean = False
+            Dim holdSessions As Boolean = False
             ' For release.exe, sessions are held only when this site's name differs from the next
             ' capture site's name. For any other module, a remote site always holds them.
             If isReleaseEXE Then
@@ -71,14 +71,13 @@ Public Class EventSender
                 Dim nextSite As String = workflowData.NextCaptureSite.Name
                 Dim namesNotEqual As Boolean = siteName.Equals(nextSite) = False
                 If namesNotEqual Then
-                    doSend = True
+                    holdSessions = True
                 End If
             Else
-                doSend = True
+                holdSessions = True
             End If
-            ' Despite the name, True means the sessions are stored for a later run and nothing is
-            ' sent.
-            If doSend Then
+            ' The sessions are stored for a later run and nothing is sent.
+            If holdSessions Then
                 ''''' // more sophisticated check
                 SerializePendingData(workflowData, allSessions.ToArray(), True)
                 DebugLog("Sending is disabled from remote sites")
@@ -230,23 +229,23 @@ Public Class EventSender
     ''' </summary>
     Private Sub SerializePendingData(workflowData As IWorkflowData, pendingSessions As Session(), bCompress As Boolean)
 
-        Dim compressed As String = SerializePendingSessions(pendingSessions, bCompress)
+        Dim serialized As String = SerializePendingSessions(pendingSessions, bCompress)
 
         Dim iPending As Integer = 1
         Dim pendingVariableName As String = PendingDataCssName + iPending.ToString()
 
         ' Empty text clears part 1 and still records a count of 1.
-        If String.IsNullOrEmpty(compressed) Then
+        If String.IsNullOrEmpty(serialized) Then
             workflowData(pendingVariableName) = String.Empty
         Else
             Dim i As Integer = 0
             iPending = 0
 
-            While (i < compressed.Length)
+            While (i < serialized.Length)
                 iPending += 1
                 pendingVariableName = PendingDataCssName + iPending.ToString()
                 Const partSize As Integer = 1300
-                Dim value = compressed.Substring(i, Math.Min(partSize, compressed.Length - i))
+                Dim value = serialized.Substring(i, Math.Min(partSize, serialized.Length - i))
                 workflowData(pendingVariableName) = value
                 i += partSize
             End While
@@ -315,8 +314,8 @@ Public Class EventSender
         End Try
         pendingData = completePendingSessions.ToString()
         ' Text with the prefix is compressed data after the prefix. Otherwise it is plain XML.
-        Dim bIsComressed = pendingData.StartsWith(CompressedPrefix)
-        If bIsComressed Then
+        Dim bIsCompressed = pendingData.StartsWith(CompressedPrefix)
+        If bIsCompressed Then
             pendingData = (pendingData.Substring(CompressedPrefix.Length))
             pendingData = Decompress(pendingData)
         End If

@@ -69,11 +69,11 @@ Public Class RetryLogic
     End Function
 
     ''' <summary>
-    ''' The seconds budget applies to every caller type, despite the parameter name. Throw
-    ''' rethrows with the original stack trace.
+    ''' The seconds budget applies to every caller type. Throw rethrows with the original stack
+    ''' trace.
     ''' </summary>
-    Public Shared Sub Retry(ByVal op As Action, ByVal callerType As CallerType, ByVal maxRetries As Integer, ByVal retrySecondsWebService As Long)
-        Dim retryState As New RetryLogic(callerType, maxRetries, retrySecondsWebService)
+    Public Shared Sub Retry(ByVal op As Action, ByVal callerType As CallerType, ByVal maxRetries As Integer, ByVal retrySeconds As Long)
+        Dim retryState As New RetryLogic(callerType, maxRetries, retrySeconds)
 
         Do
             Try
@@ -85,9 +85,9 @@ Public Class RetryLogic
         Loop
     End Sub
 
-    Public Shared Function Retry(Of T)(ByVal op As Func(Of T), ByVal callerType As CallerType, ByVal maxRetries As Integer, ByVal retrySecondsWebService As Long) As T
+    Public Shared Function Retry(Of T)(ByVal op As Func(Of T), ByVal callerType As CallerType, ByVal maxRetries As Integer, ByVal retrySeconds As Long) As T
         Dim result As T
-        Dim retryState As New RetryLogic(callerType, maxRetries, retrySecondsWebService)
+        Dim retryState As New RetryLogic(callerType, maxRetries, retrySeconds)
 
         Do
             Try

@@ -18,11 +18,11 @@ Public Class WorkflowAgent
   ''' a TypeInitializationException on first use of the class.
   ''' </summary>
   Shared Sub New()
-    Dim iniPath As String = Path.Combine(Path.Combine(AnalyticsEnvironment.ServerPath, "Config"), "AcConfig.xml")
+    Dim acConfigPath As String = Path.Combine(Path.Combine(AnalyticsEnvironment.ServerPath, "Config"), "AcConfig.xml")
     Dim xmlACConfig As XmlDocument = New XmlDocument
     ' Stops the loader from resolving external DTDs or entities.
     xmlACConfig.XmlResolver = Nothing
-    Using stream As FileStream = New FileStream(iniPath, FileMode.Open, FileAccess.Read, FileShare.Read)
+    Using stream As FileStream = New FileStream(acConfigPath, FileMode.Open, FileAccess.Read, FileShare.Read)
       xmlACConfig.Load(stream)
     End Using
 

@@ -84,9 +84,9 @@ Public Class WorkflowAgentBatchClassSetup
     Select Case CType(actionNumber, KfxOcxEvent)
       Case KfxOcxEvent.KfxOcxEventMenuClicked
         If TypeOf argument Is String Then
-          Dim argument1 As String = Convert.ToString(argument)
+          Dim menuText As String = Convert.ToString(argument)
           ' Only this exact caption opens the dialog.
-          If argument1 = "Configure Galtarix Analytics for Capture" Then
+          If menuText = "Configure Galtarix Analytics for Capture" Then
             Dim configForm As New ConfigFields(_adminApp.ActiveBatchClass)
             configForm.ShowDialog()
           End If
@@ -98,16 +98,16 @@ Public Class WorkflowAgentBatchClassSetup
         If _publishErrorsGet Then
           Dim config As GaltarixAnalyticsForCaptureConfig = GaltarixAnalyticsForCaptureConfig.Read()
 
-          Dim error1 As Boolean = False
+          Dim urlMissing As Boolean = False
           ' A missing URL adds a publish message and skips sending, but the toggle below still
           ' flips.
           If String.IsNullOrEmpty(config.Url) Then
             argument = AdminUtility.AddPublishMessage(argument, "Analytics URL must be set.")
-            error1 = True
+            urlMissing = True
           End If
 
-          If Not error1 Then
-            Dim sending As EventSender = New EventSender(config, config.DebugLogging)
+          If Not urlMissing Then
+            Dim sender As EventSender = New EventSender(config, config.DebugLogging)
             Try
               Dim publish As Publish2100 = New Publish2100()
               lstFieldTypeNames.Clear()
@@ -117,15 +117,15 @@ Public Class WorkflowAgentBatchClassSetup
               ' Arrays are declared by upper bound, so the size is Count - 1. For example, three
               ' document classes give New DocumentClass(2) with indices 0 to 2, and no classes
               ' give an empty array.
-              Dim cnt As Integer = _adminApp.ActiveBatchClass.DocumentClasses.Count - 1
-              Dim classes As Ixbedor.EventListener.DocumentClass() = New Ixbedor.EventListener.DocumentClass(cnt) {}
+              Dim lastClassIndex As Integer = _adminApp.ActiveBatchClass.DocumentClasses.Count - 1
+              Dim classes As Ixbedor.EventListener.DocumentClass() = New Ixbedor.EventListener.DocumentClass(lastClassIndex) {}
               Dim i As Integer = 0
 
               For Each documentClass As IAdminDocumentClass In _adminApp.ActiveBatchClass.DocumentClasses
                 Dim item As Ixbedor.EventListener.DocumentClass = New Ixbedor.EventListener.DocumentClass()
                 item.Class = documentClass.Name
-                Dim cnt1 As Integer = documentClass.IndexFields.Count - 1
-                Dim itemFields As String() = New String(cnt1) {}
+                Dim lastFieldIndex As Integer = documentClass.IndexFields.Count - 1
+                Dim itemFields As String() = New String(lastFieldIndex) {}
                 Dim j As Integer = 0
 
                 For Each field As IAdminField In documentClass.IndexFields
@@ -188,12 +188,12 @@ Public Class WorkflowAgentBatchClassSetup
               Next batchClassGroup
 
               publish.AssignedGroups = groupsList
-              sending.OnPublish(publish)
-            Catch ex3 As Exception
+              sender.OnPublish(publish)
+            Catch ex As Exception
               ' Any failure while gathering or sending becomes a publish message and a log entry
               ' instead of an exception.
               argument = AdminUtility.AddPublishMessage(argument, "Can't send publish data to Analytics.")
-              Logger.Log("Can't send publish data to Analytics: " & ex3.ToString(), config.MaxRetriesFileContention, config.RetrySecondsFileSystem, config.MaxLogFileSizeMB)
+              Logger.Log("Can't send publish data to Analytics: " & ex.ToString(), config.MaxRetriesFileContention, config.RetrySecondsFileSystem, config.MaxLogFileSizeMB)
             End Try
           End If
         End If

@@ -20,7 +20,7 @@ Namespace CaptureInterface
         Private Shared _attributeValueChangedExists As Boolean
         Private Shared _attributeValidChangedExists As Boolean
 
-        Private ReadOnly _ktmDocumentDocumentTypeCache As New Dictionary(Of IACDataElement2, String)
+        Private ReadOnly _ktmDocumentTypeCache As New Dictionary(Of IACDataElement2, String)
         Private ReadOnly _batchElement As IACDataElement2
         Private ReadOnly _batchHistoryEntries As New List(Of IBatchHistoryEntry)
         Private ReadOnly _pages As New List(Of Ixbedor.EventListener.Page)
@@ -198,8 +198,8 @@ Namespace CaptureInterface
 
         Private Function GetDocumentType(documentElement As IACDataElement2) As String
             Dim documentType As String = Nothing
-            If _ktmDocumentDocumentTypeCache.ContainsKey(documentElement) Then
-                documentType = _ktmDocumentDocumentTypeCache(documentElement)
+            If _ktmDocumentTypeCache.ContainsKey(documentElement) Then
+                documentType = _ktmDocumentTypeCache(documentElement)
             End If
             Return documentType
         End Function
@@ -314,7 +314,7 @@ Namespace CaptureInterface
                     document.KtmReviewOutcome = "Unchanged"
                 End If
 
-                Dim no_classification_was_found_by_ktm As Boolean = False
+                Dim systemClassified As Boolean = False
 
                 ' A stored "confidence:isConfident" pair, for example "0.85:True", takes
                 ' precedence over the review customs and the Recognition Server check above. The
@@ -344,7 +344,7 @@ Namespace CaptureInterface
                         ' The confidence is written with Double.ToString in the current culture,
                         ' which is why the read side goes through ParseDouble.
                         WorkflowData.SetDocCustomStorageString(documentElement, "Galtarix.Analytics.WFA.SystemClassified", document.KtmClassificationConfidence.ToString() & ":" & document.KtmClassificationIsConfident)
-                        no_classification_was_found_by_ktm = True
+                        systemClassified = True
                     Else
                         WorkflowData.SetDocCustomStorageString(documentElement, "Galtarix.Analytics.WFA.SystemClassified", Nothing)
                     End If
@@ -360,7 +360,7 @@ Namespace CaptureInterface
                 document.PageCount = GetPages(documentElement, document.DocumentGuid)
 
                 ' Marks documents whose mailroom classification pair was written in this pass.
-                If no_classification_was_found_by_ktm Then
+                If systemClassified Then
                     Dim c As New Ixbedor.EventListener.Custom
                     allCustoms.Add(c)
                     c.Name = "SystemClassified"
@@ -464,8 +464,8 @@ Namespace CaptureInterface
                 If (formtype IsNot Nothing) AndAlso ktmIndex.FieldName.Equals(formtype.ClassificationResultIndexFieldName) Then
                     Dim docType = ktmIndex.Value
 
-                    If Not _ktmDocumentDocumentTypeCache.ContainsKey(parentElement) Then
-                        _ktmDocumentDocumentTypeCache.Add(parentElement, docType)
+                    If Not _ktmDocumentTypeCache.ContainsKey(parentElement) Then
+                        _ktmDocumentTypeCache.Add(parentElement, docType)
                     End If
 
                 Else

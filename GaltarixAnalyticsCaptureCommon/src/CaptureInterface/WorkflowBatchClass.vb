@@ -42,14 +42,14 @@ Public Class WorkflowBatchClass
             _batchFieldDefs.Add(batchFieldDef.Name, batchFieldDef)
         Next
 
-        Dim formtypeCollection As IACDataElementCollection2 = _
+        Dim documentClassCollection As IACDataElementCollection2 = _
             setupElement.FindChildElementByName("DocumentClasses"). _
             FindChildElementsByName("DocumentClass")
         _formTypes = New Dictionary(Of String, IFormtype)()
 
-        For Each documentClassElement In formtypeCollection
-            Dim formTypes As IWorkflowAgentDocumentClass = New WorkflowAgentDocumentClass(documentClassElement, _tmGuid)
-            For Each formType In formTypes.Formtypes
+        For Each documentClassElement In documentClassCollection
+            Dim documentClass As IWorkflowAgentDocumentClass = New WorkflowAgentDocumentClass(documentClassElement, _tmGuid)
+            For Each formType In documentClass.Formtypes
                 ' Form type names must be unique across all document classes in the setup, not
                 ' just within one. A repeat throws here.
                 _formTypes.Add(formType.Name, formType)
@@ -57,15 +57,15 @@ Public Class WorkflowBatchClass
         Next
 
         ' For safety to avoid premature garbage collection of these setup com objects
-        GC.KeepAlive(formtypeCollection)
+        GC.KeepAlive(documentClassCollection)
 
-        Dim fcColl As IACDataElementCollection2 = setupElement.FindChildElementByName("FolderClasses"). _
+        Dim folderClassCollection As IACDataElementCollection2 = setupElement.FindChildElementByName("FolderClasses"). _
             FindChildElementsByName("FolderClass")
 
-        For Each folderClassElement In fcColl
-            Dim wafc As New WorkflowAgentFolderClass(folderClassElement)
+        For Each folderClassElement In folderClassCollection
+            Dim folderClass As New WorkflowAgentFolderClass(folderClassElement)
             ' A repeated folder class name throws here as well.
-            _folderClasses.Add(wafc.Name, wafc)
+            _folderClasses.Add(folderClass.Name, folderClass)
         Next
 
     End Sub

@@ -59,7 +59,7 @@ Public Class WorkflowData
     ''' Shape value of the OmrOptions of the first recognition profile with this name. Returns
     ''' Nothing when no profile matches or it has no OmrOptions. The name must not be Nothing.
     ''' </summary>
-    Private Function GetDefaultThresHold(ByVal recognitionProfileName As String, ByVal setupElement As IACDataElement2) As Nullable(Of Integer)
+    Private Function GetDefaultThreshold(ByVal recognitionProfileName As String, ByVal setupElement As IACDataElement2) As Nullable(Of Integer)
         Dim recognitionProfileCollection As IACDataElementCollection2 = setupElement.FindChildElementByName("RecognitionProfiles").FindChildElementsByName("RecognitionProfile")
         For Each recognitionProfileElement As IACDataElement2 In recognitionProfileCollection
             If recognitionProfileName.Equals(recognitionProfileElement.Item("Name")) Then
@@ -99,13 +99,13 @@ Public Class WorkflowData
 
     Public ReadOnly Property NextCaptureModule() As ICaptureModule Implements IWorkflowData.NextCaptureModule
         Get
-            Dim module2 As IModule2 = _workflowData.NextModule
+            Dim nextModule As IModule2 = _workflowData.NextModule
             ' When the next state is "Error", the reported next module becomes Quality Control
             ' ("qc.exe") whatever module is actually next.
-            If _workflowData.NextState.Name = "Error" AndAlso module2.ID <> "qc.exe" Then
+            If _workflowData.NextState.Name = "Error" AndAlso nextModule.ID <> "qc.exe" Then
                 Return New CaptureModule("Quality Control", "qc.exe")
             End If
-            Return New CaptureModule(module2.Name, module2.ID)
+            Return New CaptureModule(nextModule.Name, nextModule.ID)
         End Get
     End Property
 
