@@ -23,13 +23,12 @@ Public Class EventSenderWorkflowAgent
         Dim myWA As New Galtarix.Analytics.Capture.Common.WorkflowAgent
 
         Try
-            If DirectCast(Galtarix.Analytics.Capture.Common.WorkflowAgent.ConfigFromFile.DisableWFA, Boolean) Then
+            If Galtarix.Analytics.Capture.Common.WorkflowAgent.ConfigFromFile.DisableWFA Then
                 Return
             End If
 
             'Wrap the Galtarix Capture workflow in our interface
-            Dim ACWorkflowData As CaptureInterface.Wrapper.IACWorkflowData2 = New ACWorkflowData2(workflowData)
-            myWA.ProcessWorkflow(New CaptureInterface.WorkflowData(ACWorkflowData), Capture10_1.SiteInfo.Instance)
+            myWA.ProcessWorkflow(New CaptureInterface.WorkflowData(New ACWorkflowData2(workflowData)), Capture10_1.SiteInfo.Instance)
 
         Catch ex As SendBatchToQCException
             ' A request to route the batch to quality control propagates out of this method and is

@@ -52,7 +52,7 @@ Public Class EventSender
         Dim isReleaseEXE As Boolean = (workflowData.NextCaptureModule.Id = "release.exe")
         ' Retries apply only when the next module is release.exe or RetryAllModules is set.
         ' Otherwise zero retries are used, so the first failure goes straight to the Catch.
-        Dim doRetry As Boolean = If(isReleaseEXE OrElse _config.RetryAllModules, True, False)
+        Dim doRetry As Boolean = isReleaseEXE OrElse _config.RetryAllModules
         Dim maxWebRetries = If(doRetry, _config.MaxRetriesWebService, 0)
         Dim retrySecondsWebService = If(doRetry, _config.RetrySecondsWebService, 0)
 
@@ -376,8 +376,7 @@ Public Class EventSender
     Public Function GetSecureFieldsR() As IList(Of String)
         Dim result As IList(Of String) = New List(Of String)
         Try
-            Dim operationResult As Object = RetryWebService(Function() Me.GetSecureFields, _config.MaxRetriesWebService, _config.RetrySecondsWebService)
-            result = CType(operationResult, IList(Of String))
+            result = CType(RetryWebService(Function() Me.GetSecureFields, _config.MaxRetriesWebService, _config.RetrySecondsWebService), IList(Of String))
         Catch ex As Exception
             DebugLog("The Event Listener does not support secure field.")
         End Try

@@ -44,9 +44,9 @@ Public Class ListenerClient
         ' service should wait prior to throwing an exception. Default
         ' is one minute; use the TimeSpan class to define the units of
         ' time for the timeout.
-        basicHttpBinding.ReceiveTimeout = TimeSpan.FromSeconds(CDbl(config.RequestTimeoutSeconds))
+        basicHttpBinding.ReceiveTimeout = TimeSpan.FromSeconds(config.RequestTimeoutSeconds)
         ' Both directions use the same RequestTimeoutSeconds value.
-        basicHttpBinding.SendTimeout = TimeSpan.FromSeconds(CDbl(config.RequestTimeoutSeconds))
+        basicHttpBinding.SendTimeout = TimeSpan.FromSeconds(config.RequestTimeoutSeconds)
 
         Dim customBinding = New CustomBinding(basicHttpBinding)
 

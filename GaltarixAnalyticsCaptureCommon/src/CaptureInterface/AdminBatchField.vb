@@ -10,8 +10,8 @@ Public Class AdminBatchField
     Private _kcBatchField As Object
     Private _batchClass As IAdminBatchClass
 
-    Public Sub New(kcIndexField As Object, batchClass As IAdminBatchClass)
-        _kcBatchField = kcIndexField
+    Public Sub New(kcBatchField As Object, batchClass As IAdminBatchClass)
+        _kcBatchField = kcBatchField
         _batchClass = batchClass
     End Sub
 
@@ -54,9 +54,7 @@ Public Class AdminBatchField
 
     Public Property Selected As Boolean Implements IAdminField.Selected
         Get
-            ' This is the same text as AdminIndexField.SELECT_KEY but written as a literal, so
-            ' changing one does not change the other.
-            Dim strSelected As String = CustomStorageString("Galtarix.Analytic.Selected")
+            Dim strSelected As String = CustomStorageString(AdminIndexField.SELECT_KEY)
             ' An empty value, including one from a failed read, defaults to selected.
             If String.IsNullOrEmpty(strSelected) Then
                 Return True
@@ -65,7 +63,7 @@ Public Class AdminBatchField
             End If
         End Get
         Set(value As Boolean)
-            CustomStorageString("Galtarix.Analytic.Selected") = value
+            CustomStorageString(AdminIndexField.SELECT_KEY) = value
         End Set
     End Property
 

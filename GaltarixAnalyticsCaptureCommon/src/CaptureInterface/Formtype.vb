@@ -74,7 +74,7 @@ Public Class Formtype
 
         ' True when confidence is at least the index zone confidence. With a threshold of 80, 80
         ' gives True and 79 gives False. Never Nothing here.
-        Return CBool(_indexZoneConfidence <= confidence)
+        Return _indexZoneConfidence <= confidence
     End Function
 
 End Class

@@ -45,7 +45,7 @@ Public Class WorkflowAgentBatchField
                     End If
                 End If
                 ' Any other value, such as "0" or "yes", gives False rather than throwing.
-                _selected = CBool(value = "true")
+                _selected = (value = "true")
             End If
             Return _selected
         End Get

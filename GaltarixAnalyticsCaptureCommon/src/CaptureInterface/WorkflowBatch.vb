@@ -457,12 +457,10 @@ Namespace CaptureInterface
                 indexField.IsValid = valid
                 indexField.UserChanged = userChanged
 
-                Dim ktmIndex = indexField
-
                 ' The classification result field is never reported as a field. Its value is only
                 ' cached as the document type, and the first value seen for an element wins.
-                If (formtype IsNot Nothing) AndAlso ktmIndex.FieldName.Equals(formtype.ClassificationResultIndexFieldName) Then
-                    Dim docType = ktmIndex.Value
+                If (formtype IsNot Nothing) AndAlso indexField.FieldName.Equals(formtype.ClassificationResultIndexFieldName) Then
+                    Dim docType = indexField.Value
 
                     If Not _ktmDocumentTypeCache.ContainsKey(parentElement) Then
                         _ktmDocumentTypeCache.Add(parentElement, docType)
@@ -477,7 +475,7 @@ Namespace CaptureInterface
                         Continue For
                     End If
 
-                    If Not IsFieldIncluded(elementType, formtype, folderClass, ktmIndex.FieldName) Then
+                    If Not IsFieldIncluded(elementType, formtype, folderClass, indexField.FieldName) Then
                         Continue For
                     End If
 
@@ -485,35 +483,35 @@ Namespace CaptureInterface
 
                     ' Configured exclusions remove a field by name, or by value, before it is
                     ' added.
-                    If config.ExcludedFieldNames IsNot Nothing AndAlso config.ExcludedFieldNames.Contains(ktmIndex.FieldName) Then
+                    If config.ExcludedFieldNames IsNot Nothing AndAlso config.ExcludedFieldNames.Contains(indexField.FieldName) Then
                         Continue For
                     End If
 
-                    If config.IgnoreFieldValues IsNot Nothing AndAlso config.IgnoreFieldValues.Contains(ktmIndex.Value) Then
+                    If config.IgnoreFieldValues IsNot Nothing AndAlso config.IgnoreFieldValues.Contains(indexField.Value) Then
                         Continue For
                     End If
 
                     If Not isBatchField Then
                         ' RowNumber must hold an integer for non-batch fields. Batch fields are
                         ' always row 1.
-                        ktmIndex.RowNumber = CInt(indexFieldElement("RowNumber"))
-                        ktmIndex.Confidence = indexFieldElement("Confidence")
-                        ktmIndex.TableName = tableName
+                        indexField.RowNumber = CInt(indexFieldElement("RowNumber"))
+                        indexField.Confidence = indexFieldElement("Confidence")
+                        indexField.TableName = tableName
                     Else
-                        ktmIndex.RowNumber = 1
+                        indexField.RowNumber = 1
                     End If
 
                     If elementType = KCElementType.Folder Then
-                        ktmIndex.FolderClass = folderClass.Name
-                        ktmIndex.FolderLevel = folderLevel
+                        indexField.FolderClass = folderClass.Name
+                        indexField.FolderLevel = folderLevel
                     End If
 
                     ' Secured values are masked only in changed-only mode.
-                    If _changedFieldsOnly And IsSecuredField(ktmIndex.FieldName) Then
-                        ktmIndex.Value = ReplaceValueWithAsterisk(ktmIndex.Value)
+                    If _changedFieldsOnly And IsSecuredField(indexField.FieldName) Then
+                        indexField.Value = ReplaceValueWithAsterisk(indexField.Value)
                     End If
 
-                    result.Add(ktmIndex)
+                    result.Add(indexField)
                 End If
             Next
 
