@@ -18,9 +18,9 @@ Friend Class Encryption
             _saltValueBytes = Convert.FromBase64String(salt)
         End If
         Dim derivedPassword As New Rfc2898DeriveBytes(Encoding.Unicode.GetBytes(Pswd), _saltValueBytes, 1)
-        Dim sed As New TripleDESCryptoServiceProvider()
-        _iv = New Byte(sed.IV.Length - 1) {}
-        _keyBytes = derivedPassword.GetBytes(CInt(sed.KeySize / 8))
+        Dim tripleDes As New TripleDESCryptoServiceProvider()
+        _iv = New Byte(tripleDes.IV.Length - 1) {}
+        _keyBytes = derivedPassword.GetBytes(CInt(tripleDes.KeySize / 8))
     End Sub
 
     Public ReadOnly Property Salt() As String

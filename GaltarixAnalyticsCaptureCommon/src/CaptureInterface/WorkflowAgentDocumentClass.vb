@@ -19,19 +19,16 @@ Public Class WorkflowAgentDocumentClass
         Dim customStorageStrings As List(Of ICustomStorageString) = WorkflowData.GetCustomStorageStrings(documentClassElement, _
                                                                                                          "DocumentClassCustomStorageStrings", "DocumentClassCustomStorageString")
         Dim classificationResultIndexFieldName As String = Nothing
-        Dim clResIndexFieldNameCSS As ICustomStorageString
 
         ' The key is the batch class TM.GUID followed by ":TM.ClassificationResultIndexField".
         ' Only the first match is used.
         For Each css In customStorageStrings.Where(Function(c) c.Name = tmGuid & ":TM.ClassificationResultIndexField")
-            clResIndexFieldNameCSS = css
-
             ' There is no explicit way to get classification result index field name.
             ' Windows Script Host on the administration module implied that this value
             ' is stored in the css and finds that by guessing that it has the string ":TM.ClassificationResultIndexField"
             ' We do the same to retrieve this value. We could not find a setup data element associated 
             ' the batch class classificaiton result indexfield.
-            classificationResultIndexFieldName = clResIndexFieldNameCSS.Value
+            classificationResultIndexFieldName = css.Value
             Exit For
         Next
 
@@ -40,14 +37,14 @@ Public Class WorkflowAgentDocumentClass
             classificationResultIndexFieldName = ""
         End If
         ' Get all the fields that are defined in the index field definitions.
-        Dim indexFieldCDEs As Dictionary(Of String, IWorkflowAgentField) = New Dictionary(Of String, IWorkflowAgentField)
+        Dim indexFieldDefinitions As Dictionary(Of String, IWorkflowAgentField) = New Dictionary(Of String, IWorkflowAgentField)
         Dim indexFieldDefCollection As IACDataElementCollection2 = _
                     documentClassElement.FindChildElementByName("IndexFieldDefinitions"). _
                     FindChildElementsByName("IndexFieldDefinition")
         For Each indexFieldDefElement In indexFieldDefCollection
             Dim field As IWorkflowAgentField = New WorkflowAgentIndexField(indexFieldDefElement)
             ' A repeated index field name throws and fails the whole batch class construction.
-            indexFieldCDEs.Add(field.Name, field)
+            indexFieldDefinitions.Add(field.Name, field)
         Next
 
         Dim formTypeCollection As IACDataElementCollection2 = _
@@ -58,7 +55,7 @@ Public Class WorkflowAgentDocumentClass
 
         For Each formTypeElement In formTypeCollection
             Dim formType As IFormtype = _
-                New Formtype(formTypeElement, documentClassName, indexFieldCDEs, classificationResultIndexFieldName)
+                New Formtype(formTypeElement, documentClassName, indexFieldDefinitions, classificationResultIndexFieldName)
 
             _formTypes.Add(formType)
         Next
